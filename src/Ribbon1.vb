@@ -37,6 +37,20 @@ Public Class Ribbon1
 
     End Sub
 
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs)
+        Try
+            Call IniSet()     '初期化
+            Call InCntl()     '入力を読む
+            If iErr = 0 Then
+                Call PictSet()    'シェイプを置く
+                Call Bubble()     '泡の計算と表示
+            End If
+        Catch ex As Exception
+            MessageBox.Show("予期しないエラーが発生しました。" & "[" & ex.Message & "]")
+        End Try
+
+    End Sub
+
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles Button2.Click
         Try
             Call ResetSt()    'シートのリセットをする
@@ -658,6 +672,75 @@ Public Class Ribbon1
                 End If
             Next i
         End While
+
+    End Sub
+
+    ''' <summary>
+    ''' Places the shapes that Bubble() moves: the bubbles at the tank's bottom (x 80 mm, y 200 mm),
+    ''' sized for Rob, and the squid, octopus and flowers that are on, at the left edge.
+    ''' </summary>
+    Private Sub PictSet()
+
+        Dim oWs As Excel.Worksheet
+        Dim sSize As Single                     '泡の大きさ[ポイント]
+        Dim i As Integer
+
+        Globals.Sheet1.Select()
+        oWs = Globals.ThisWorkbook.Application.ActiveSheet
+
+        ' 150 mm of drawing stands for Hwa metres, so Rob metres is Rob / (Hwa / 150) mm.
+        sSize = Rob / (Hwa / 150) / Dtpp
+        For i = 1 To nBubble
+            PictB(i) = oWs.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeOval, 80 / Dtpp, 200 / Dtpp, sSize, sSize)
+        Next i
+
+        If ika = 1 Then             '烏賊
+            PictIka(1) = oWs.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeOval, 0, 175 / Dtpp, 15 / Dtpp, 6 / Dtpp)
+        End If
+        If tako = 1 Then            'タコ
+            PictTako(1) = oWs.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeOval, 0, 100 / Dtpp, 12 / Dtpp, 10 / Dtpp)
+        End If
+        If hanadai = 1 Then         '花
+            For i = 1 To 10
+                PictHanadai(i) = oWs.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeOval, 0, 60 / Dtpp, 5 / Dtpp, 5 / Dtpp)
+            Next i
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' Brings Sheet1 back to how the template opened, the typed inputs aside: deletes the shapes a
+    ''' run left, clears the results, the countdown and the NG marks, and the red font.
+    ''' </summary>
+    Private Sub ResetSt()
+
+        Dim oWs As Excel.Worksheet
+        Dim i As Integer
+        Dim jCol As Integer
+
+        Globals.Sheet1.Select()
+        oWs = Globals.ThisWorkbook.Application.ActiveSheet
+
+        '目盛り、泡、烏賊、タコ、花を消す
+        For i = oWs.Shapes.Count To 1 Step -1
+            oWs.Shapes.Item(i).Delete()
+        Next i
+
+        oWs.Cells(2, 2).Value = ""          'カウントダウン
+        oWs.Cells(24, 13).Value = ""        '経過時間
+        For i = 25 To 27                    '泡の直径、水深、上昇速度
+            For jCol = 13 To 22
+                oWs.Cells(i, jCol).Value = ""
+            Next jCol
+        Next i
+
+        For i = 7 To 11
+            oWs.Cells(i, 15).Value = ""     '結果
+            oWs.Cells(i, 16).Value = ""     'メッセージ
+            oWs.Cells(i, 13).Font.Color = RGB(0, 0, 0)  '既定の黒文字
+            oWs.Cells(i, 15).Font.Color = RGB(0, 0, 0)
+            oWs.Cells(i, 16).Font.Color = RGB(0, 0, 0)
+        Next i
 
     End Sub
 
