@@ -72,10 +72,12 @@ Namespace Microsoft.Office.Interop.Excel
         End Sub
 
         Public Function Cells(ByVal RowIndex As Integer, ByVal ColumnIndex As Integer) As Range
-            If Not Store.ContainsKey((RowIndex, ColumnIndex)) Then
-                Store((RowIndex, ColumnIndex)) = New Range
+            Dim cell As Range = Nothing
+            If Not Store.TryGetValue((RowIndex, ColumnIndex), cell) Then
+                cell = New Range
+                Store.Add((RowIndex, ColumnIndex), cell)
             End If
-            Return Store((RowIndex, ColumnIndex))
+            Return cell
         End Function
     End Class
 
