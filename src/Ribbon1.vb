@@ -286,6 +286,7 @@ Public Class Ribbon1
             ' Rob up to 1.2 times Rob.
             RDou1 = Int(2001 * Rnd() + 10000) / 10000.0
             ArD0(i) = Rob * RDou1
+            ArD(i) = ArD0(i)
         Next i
 
         For i = 1 To nBubble
