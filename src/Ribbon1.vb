@@ -422,9 +422,9 @@ Public Class Ribbon1
                 End If
             Next i
 
-            ' This is the only exit from the While loop. With nBubble = 0 it exits on the first
-            ' cycle, after the countdown and the scale are drawn.
-            If nEnd = nBubble Then
+            ' This is the only exit from the While loop. With nBubble = 0 or less it exits on the
+            ' first cycle, after the countdown and the scale are drawn.
+            If nEnd >= nBubble Then
                 Exit Sub
             End If
 

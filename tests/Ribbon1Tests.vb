@@ -61,6 +61,14 @@ Public Class Ribbon1Tests
     End Sub
 
     <Fact>
+    Public Sub CalcEndsOnANegativeBubbleCount()
+        Cell(11, 13).Value = -1.0
+        Press(Calc)
+
+        Assert.Equal(0.0, Cell(24, 13).Value)
+    End Sub
+
+    <Fact>
     Public Sub CalcMarksBadEntriesAndRunsNothing()
         Cell(7, 13).Value = 0.0
         Cell(8, 13).Value = "abc"
