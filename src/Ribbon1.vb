@@ -388,7 +388,7 @@ Public Class Ribbon1
                         ArHuwa(i) = ArD0(i) * ((101325 + Rou * Grav * Hwa) / (101325 + Rou * Grav * ArY1(i))) ^ (1 / 3)
                         ' The displayed diameter moves two thirds of the way toward the
                         ' pressure-based value each cycle, so size changes lag the depth.
-                        ArD(i) = ArD(i) + 0.6666666666666666 * (ArHuwa(i) - ArD(i))
+                        ArD(i) = ArD(i) + 2 / 3 * (ArHuwa(i) - ArD(i))
                     Loop While s1 <> 1
                     ArMikan(i) = 1
                     nCalc = nCalc + 1  '計算した泡をカウントする
