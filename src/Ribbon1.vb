@@ -3,7 +3,7 @@ Imports Excel = Microsoft.Office.Interop.Excel
 
 Public Class Ribbon1
     Const Pi As Double = 3.14159265358979
-    Const SIrate As Double = 9.80665
+    Const StandardGravity As Double = 9.80665
     ''' <summary>
     ''' Dividing a length in mm by Dtpp gives points. Example: 50 mm is about 141.7 points.
     ''' </summary>
@@ -270,7 +270,7 @@ Public Class Ribbon1
 
         sTimes = 0
         Dt = 0.1    'sec
-        Grav = SIrate
+        Grav = StandardGravity
 
         Call ClaD1(ArDt, 100, 0)
         Call CLaI1(iUp, 100, 0)
