@@ -18,7 +18,7 @@ Public Class Ribbon1
     Private Rou As Double '液密度[kg/m3]
     Private Ita As Double '粘度[Pa.s]
     Private Hwa As Double '水槽水深[m]
-    Private Rob As Double '空気密度[kg/m3]
+    Private Rob As Double '泡の直径[m]
 
     Private nBubble As Integer
 
